@@ -549,9 +549,17 @@ Public Class mFrmH8412MT
                 ' The path is gstrImageUrl followed directly by maker, a backslash and the product
                 ' code, e.g. the prefix plus "12\AB-1.jpg". gstrImageUrl must therefore end with
                 ' its own separator. A missing file shows the ErrorImage.
-                PictureBox1.ImageLocation = String.Format("{0}{1}\{2}.jpg", gstrImageUrl,
+                Dim strUrl As String = String.Format("{0}{1}\{2}.jpg", gstrImageUrl,
                                                           dgvDisp.CurrentRow.Cells("MAKER").Value,
                                                           dgvDisp.CurrentRow.Cells("HINBAN").Value)
+                ' Mono's grid raises this event twice for one selection, and its PictureBox cancels
+                ' a running load and throws when another starts: a load under way is left alone.
+                If PictureBox1.ImageLocation <> strUrl OrElse PictureBox1.Image Is Nothing Then
+                    Try
+                        PictureBox1.ImageLocation = strUrl
+                    Catch ex As NotSupportedException
+                    End Try
+                End If
             Else
                 PictureBox1.Image = Nothing
             End If
@@ -608,6 +616,7 @@ Public Class mFrmH8412MT
             ' The target is cleared first so a reused table holds only this query's rows.
             dtbTable.Clear()                                                 '---> 96/05/09
             dtbTable.Load(mdrdMate, LoadOption.OverwriteChanges)             '---> 96/05/09
+            mdrdMate.Close()                                                     '---> 96/05/09
 
             FncSQL_Read_Exec_Table = True
 
@@ -615,8 +624,6 @@ Public Class mFrmH8412MT
             Call gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)    ' ログエラー出力
             FncSQL_Read_Exec_Table = False
         End Try
-
-        mdrdMate.Close()                                                     '---> 96/05/09
 
     End Function
 
