@@ -84,9 +84,10 @@ Public Class JobTests
                   Press(frm, Keys.F9)
                   Assert.False(frm.Enabled)
                   Dim pid As Integer = 0
-                  Assert.True(Pump(Function() PriceChange(pid) IsNot Nothing))
-                  Assert.Equal({"-maker", "2", "-hinban", "P2"}, PriceChange(pid).Skip(1))
-                  Process.GetProcessById(pid).Kill()
+                  Pump(Function() PriceChange(pid) IsNot Nothing)
+                  Dim args = PriceChange(pid)
+                  If pid <> 0 Then Process.GetProcessById(pid).Kill()
+                  Assert.Equal({"-maker", "2", "-hinban", "P2"}, args.Skip(1))
                   Assert.True(Pump(Function() frm.Enabled))
               End Sub)
     End Sub
