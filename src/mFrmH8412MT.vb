@@ -550,8 +550,8 @@ Public Class mFrmH8412MT
                 ' code, e.g. the prefix plus "12\AB-1.jpg". gstrImageUrl must therefore end with
                 ' its own separator. A missing file shows the ErrorImage.
                 Dim strUrl As String = String.Format("{0}{1}\{2}.jpg", gstrImageUrl,
-                                                          dgvDisp.CurrentRow.Cells("MAKER").Value,
-                                                          dgvDisp.CurrentRow.Cells("HINBAN").Value)
+                                                     dgvDisp.CurrentRow.Cells("MAKER").Value,
+                                                     dgvDisp.CurrentRow.Cells("HINBAN").Value)
                 ' Mono's grid raises this event twice for one selection, and its PictureBox cancels
                 ' a running load and throws when another starts: a load under way is left alone.
                 If PictureBox1.ImageLocation <> strUrl OrElse PictureBox1.Image Is Nothing Then
