@@ -616,7 +616,6 @@ Public Class mFrmH8412MT
             ' The target is cleared first so a reused table holds only this query's rows.
             dtbTable.Clear()                                                 '---> 96/05/09
             dtbTable.Load(mdrdMate, LoadOption.OverwriteChanges)             '---> 96/05/09
-            mdrdMate.Close()                                                     '---> 96/05/09
 
             FncSQL_Read_Exec_Table = True
 
@@ -624,6 +623,8 @@ Public Class mFrmH8412MT
             Call gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)    ' ログエラー出力
             FncSQL_Read_Exec_Table = False
         End Try
+
+        If mdrdMate IsNot Nothing Then mdrdMate.Close()                      '---> 96/05/09
 
     End Function
 
