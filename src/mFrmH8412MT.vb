@@ -243,7 +243,7 @@ Public Class mFrmH8412MT
         CntFP.mcntFPcolFColor(1) = Color.Black
 
         ' F3, F7, F11, F12 and the shifted keys stay disabled. F8 and F9 start disabled and are
-        ' enabled by FncDate_Get_Main once data exists.
+        ' enabled by FncData_Get_Main once data exists.
         CntFP.mcntFPintF_FUNC(3) = False
         CntFP.mcntFPstrL_NAME(3) = "F3"
         CntFP.mcntFPstrB_NAME(3) = "中止"
@@ -333,8 +333,8 @@ Public Class mFrmH8412MT
         ' フォームを再表示する
         Me.Refresh()
 
-        ' If loading fails the screen closes; an empty result is closed inside FncDate_Get_Main.
-        If FncDate_Get_Main() = False Then                 '---> 96/05/09 Change Start
+        ' If loading fails the screen closes; an empty result is closed inside FncData_Get_Main.
+        If FncData_Get_Main() = False Then                 '---> 96/05/09 Change Start
             MsgBox("データー取得に失敗しました。")
             Me.Close()
         End If
@@ -499,7 +499,7 @@ Public Class mFrmH8412MT
     Private Sub txtDateE_Validated(ByVal sender As Object, ByVal e As System.EventArgs)
 
 
-        If FncDate_Get_Main() = False Then                 '---> 96/05/09 Change Start
+        If FncData_Get_Main() = False Then                 '---> 96/05/09 Change Start
             MsgBox("データー取得に失敗しました。")
 
         End If
@@ -602,7 +602,7 @@ Public Class mFrmH8412MT
 
     Private Function FncSQL_Read_Exec_Table(ByVal strSQL As String, ByRef dtbTable As DataTable) As Boolean
         ' This returns False only when the query throws. An empty result still returns True with
-        ' an empty table, and FncDate_Get_Main then treats it as no data.
+        ' an empty table, and FncData_Get_Main then treats it as no data.
         FncSQL_Read_Exec_Table = True
 
         Try
@@ -682,7 +682,7 @@ Public Class mFrmH8412MT
         ' SORT終了時
         gdtbARARI.Clear()
         ' gdtbARARI now refers to a new table, so anything bound to the old one must be rebound.
-        ' FncDate_Get_Main does this through CntFP_cntFkey_Down.
+        ' FncData_Get_Main does this through CntFP_cntFkey_Down.
         gdtbARARI = dtbW1
 
         ' X00〜X150までに絞る
@@ -1372,8 +1372,8 @@ Public Class mFrmH8412MT
     '*  処理説明   : データー取得
     '*　　　　　:                       
     '*******************************************************************************
-    Private Function FncDate_Get_Main() As Boolean
-        FncDate_Get_Main = True
+    Private Function FncData_Get_Main() As Boolean
+        FncData_Get_Main = True
 
 
         'システム名セット
@@ -1418,7 +1418,7 @@ Public Class mFrmH8412MT
                 Me.Close()
             End If
         Else
-            FncDate_Get_Main = False
+            FncData_Get_Main = False
         End If
 
         CntFP.mcntFPstrMsg = ""
@@ -1456,7 +1456,7 @@ Public Class mFrmH8412MT
         strSQL = strSQL & " WHERE A.KAISYA   = " & gintIni会社
 
         dtbWORK.Clear()
-        ' gdtbMain is filled only when the query succeeds; on failure it stays as FncDate_Get_Main
+        ' gdtbMain is filled only when the query succeeds; on failure it stays as FncData_Get_Main
         ' cleared it.
         If FncSQL_Read_Exec_Table(strSQL, dtbWORK) = True Then
             Call subdtbTable_To_gdtbMain(dtbWORK)
