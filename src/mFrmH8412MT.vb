@@ -370,10 +370,10 @@ Public Class mFrmH8412MT
                 CntHP.mcntHP_Disp()
                 dgvDisp.Columns("PP").HeaderText = "粗利"
                 ' The grid is hidden while DataSource changes. Rebinding recreates the rows, so
-                ' subdvgDisp_Syori must reapply the subtotal alignment every time.
+                ' subdgvDisp_Syori must reapply the subtotal alignment every time.
                 dgvDisp.Visible = False
                 dgvDisp.DataSource = gdtbARARI
-                Call subdvgDisp_Syori()
+                Call subdgvDisp_Syori()
                 dgvDisp.Visible = True
                 ' gintDispType also selects the exported table, the CSV file name and the CSV
                 ' value column title.
@@ -384,7 +384,7 @@ Public Class mFrmH8412MT
                 dgvDisp.Columns("PP").HeaderText = "数量"
                 dgvDisp.Visible = False
                 dgvDisp.DataSource = gdtbKOSU
-                Call subdvgDisp_Syori()
+                Call subdgvDisp_Syori()
                 dgvDisp.Visible = True
                 gintDispType = 2
             Case 6
@@ -393,7 +393,7 @@ Public Class mFrmH8412MT
                 dgvDisp.Columns("PP").HeaderText = "売上"
                 dgvDisp.Visible = False
                 dgvDisp.DataSource = gdtbURKEI
-                Call subdvgDisp_Syori()
+                Call subdgvDisp_Syori()
                 dgvDisp.Visible = True
                 gintDispType = 3
             Case 8
@@ -482,7 +482,7 @@ Public Class mFrmH8412MT
 
     End Sub
 
-    Private Sub subdvgDisp_Syori()
+    Private Sub subdgvDisp_Syori()
 
         Dim indRowM As Integer
         For indRowM = 0 To dgvDisp.RowCount - 1
