@@ -399,23 +399,23 @@ Public Class mFrmH8412MT
             Case 8
                 Call subＣＳＶ書出処理()
             Case 9
-                Call BaiinStart()
+                Call BaikaStart()
 
         End Select
 
     End Sub
 
-    Private Sub BaiinStart()
-        Dim index As Integer
+    Private Sub BaikaStart()
+        Dim intSUB As Integer
         Dim dgvRow = dgvDisp.CurrentRow
         If dgvRow Is Nothing Then
             Return
         End If
 
         ' Only detail rows, SUB 0, carry a product; subtotal and percentage rows are ignored.
-        index = dgvRow.Cells("SUBL").Value
+        intSUB = dgvRow.Cells("SUBL").Value
 
-        If index <> 0 Then
+        If intSUB <> 0 Then
             Return
         End If
 
@@ -427,10 +427,10 @@ Public Class mFrmH8412MT
 
         Dim Maker As Integer
         Dim HINBAN As String
-        Dim agrs As String
+        Dim args As String
         Dim ret As Boolean
 
-        Dim syncline As Action(Of Boolean) =
+        Dim setEnabled As Action(Of Boolean) =
             Sub(flg As Boolean)
                 Me.Enabled = flg
                 If flg Then
@@ -442,19 +442,19 @@ Public Class mFrmH8412MT
         Maker = dgvRow.Cells("MAKER").Value
         HINBAN = dgvRow.Cells("HINBAN").Value
 
-        agrs = String.Empty
+        args = String.Empty
 
         ' Example arguments: -maker 12 -hinban "AB-1". The product code is trimmed and quoted, and
         ' left out when blank.
-        agrs = agrs & String.Format("-maker {0} ", Maker)
+        args = args & String.Format("-maker {0} ", Maker)
         If Not String.IsNullOrWhiteSpace(HINBAN) Then
-            agrs = agrs & String.Format("-hinban ""{0}"" ", HINBAN.Trim())
+            args = args & String.Format("-hinban ""{0}"" ", HINBAN.Trim())
         End If
 
 
         prc = New Process()
         prc.StartInfo.FileName = filepath
-        prc.StartInfo.Arguments = agrs
+        prc.StartInfo.Arguments = args
         ' Without EnableRaisingEvents the Exited event is never raised, and the form would stay
         ' disabled.
         prc.EnableRaisingEvents = True    ' プロセスの終了を検知する
@@ -463,7 +463,7 @@ Public Class mFrmH8412MT
         Dim exited = Sub(senderB As Object, eB As EventArgs)
                          ' Exited is raised on a thread-pool thread, so re-enabling the form is
                          ' marshalled to the UI thread with Invoke.
-                         Me.Invoke(Sub() syncline(True))
+                         Me.Invoke(Sub() setEnabled(True))
                      End Sub
 
         Try
@@ -476,7 +476,7 @@ Public Class mFrmH8412MT
         ' The form is disabled only when the process started. If Start throws, ret stays False and
         ' the form remains usable.
         If ret Then
-            syncline.Invoke(False)
+            setEnabled.Invoke(False)
             AddHandler prc.Exited, exited
         End If
 
@@ -511,10 +511,9 @@ Public Class mFrmH8412MT
         ' product detail dialog, and ShowDialog blocks until it closes.
         If e.RowIndex >= 0 Then
 
-            Dim index As Integer = dgvDisp.Rows(e.RowIndex).Cells("LINE").Value
-            Dim sindex As Integer = dgvDisp.Rows(e.RowIndex).Cells("SUBL").Value
+            Dim intSUB As Integer = dgvDisp.Rows(e.RowIndex).Cells("SUBL").Value
 
-            If sindex = 0 Then
+            If intSUB = 0 Then
                 Dim intMAKER As Integer
                 Dim strHINBAN As String
                 intMAKER = dgvDisp.Rows(e.RowIndex).Cells("MAKER").Value
