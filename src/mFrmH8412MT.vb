@@ -1665,7 +1665,7 @@ Public Class mFrmH8412MT
         
         With gobjTenpo
             .mintKAISYA = gintIni会社
-            .Fnc店舗をDataTableへ(gdtbTenpo, 0, Fix(Int32.MaxValue))
+            .Fnc店舗をDataTableへ(gdtbTenpo, 0, Int32.MaxValue)
         End With
 
 
