@@ -1382,7 +1382,7 @@ Public Class mFrmH8412MT
 
         ' 初期化
         gdtbMain.Clear()
-        gdtbARARI.Clone()
+        gdtbARARI.Clear()
         gdtbKOSU.Clear()
         gdtbURKEI.Clear()
         CntHP.mcntHP_NAME(0) = gHeaderTitle & "(粗利 千)"                  '20140108 INSERT
