@@ -86,7 +86,7 @@ Public Class mFrmH8412MT
         gobjTenpo = Nothing
         gobjTanto = Nothing
         gobjSystm = Nothing          ' システム
-        gobjSyohn = Nothing          ' 諸方策
+        gobjSyohn = Nothing          ' 商品
         gobjSname = Nothing          ' 汎用名
         gFrmMs_Get = Nothing   ' 名称マスター照会
     End Sub
